@@ -59,8 +59,9 @@ Module Module1
                 strFileToConvert = myfile.Name
                 ' The bare name resolves against the current directory, which is the directory
                 ' listed above.
-                Dim img As New Bitmap(strFileToConvert)
-                img.Save(strFileToConvert & ".gif", Imaging.ImageFormat.Gif)
+                Using img As New Bitmap(strFileToConvert)
+                    img.Save(strFileToConvert & ".gif", Imaging.ImageFormat.Gif)
+                End Using
                 Console.Write("Sucessfully Converted to " & strFileToConvert & ".gif" & vbCrLf)
             Catch ex As Exception
 
