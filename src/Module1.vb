@@ -46,7 +46,7 @@ Module Module1
     Public Sub ConvertAll()
         'convert everything
         Dim di As New DirectoryInfo(Environment.CurrentDirectory)
-        Dim filelist() As FileInfo = di.GetFiles("*.tif")
+        Dim filelist() As FileInfo = di.GetFiles(filetypes)
         Dim myfile As FileInfo
         Console.WriteLine("Converting all tif files in the current directory." & vbCrLf)
         For Each myfile In filelist
